@@ -318,8 +318,10 @@ Public Class CVGLegacy
             Threading.Thread.Sleep(1000)
             bOK = handleWrite()
         End If
-        ' The reader leaves its loop at its next check of m_bContinue.
+        ' The reader leaves its loop at its next check of m_bContinue, within the port's
+        ' ReadTimeout, and is waited for so it cannot read from the next port opened.
         m_bContinue = False
+        m_threadRead.Join()
         Threading.Thread.Sleep(10)
         m_ComPort.Close()
         m_ComPort = Nothing
@@ -356,6 +358,7 @@ Public Class CVGLegacy
             bOK = handleRead()
         End If
         m_bContinue = False
+        m_threadRead.Join()
         Threading.Thread.Sleep(10)
         m_ComPort.Close()
         m_ComPort = Nothing

@@ -44,9 +44,9 @@ Public Class frmComm
         ' Add any initialization after the InitializeComponent() call.
         Me.m_PortName = refPortName
         Select Case refVGType
-            Case VG02Config.frmMain.UnitType.VGLegacy
+            Case VG02Config.frmMain.UnitType.Legacy
                 optLegacy.Checked = True
-            Case VG02Config.frmMain.UnitType.VG02B
+            Case VG02Config.frmMain.UnitType.Modbus
                 optVG02B.Checked = True
             Case VG02Config.frmMain.UnitType.Unknown
                 optAuto.Checked = True

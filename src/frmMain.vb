@@ -143,6 +143,7 @@ Public Class frmMain
         Dim mdbus As CVGModbus
         Dim bSuccess As Boolean = False
 
+        l.PortName = m_PortName
         l.BaudRate = 9600
         l.DataBits = 8
         l.StopBits = StopBits.One
@@ -161,6 +162,7 @@ Public Class frmMain
             StatusBarMsg.Text = "Checking for VG02B..."
 
             mdbus = New CVGModbus()
+            mdbus.PortName = m_PortName
             mdbus.BaudRate = 9600
             mdbus.DataBits = 8
             mdbus.StopBits = StopBits.One
@@ -269,6 +271,7 @@ Public Class frmMain
                 End If  'mbus.readCconfig()
             Case UnitType.Legacy
                 lv02 = New CVGLegacy()
+                lv02.PortName = m_PortName
                 If (lv02.ReadConfig()) Then
                     m_arrayConfig(K_NUMINPUTS) = lv02.NumInputs
                     m_arrayConfig(K_D) = lv02.D
@@ -317,6 +320,7 @@ Public Class frmMain
         Select Case m_UnitType
             Case UnitType.Legacy
                 lv02 = New CVGLegacy
+                lv02.PortName = m_PortName
                 lv02.NumInputs = m_arrayConfig(K_NUMINPUTS)
                 lv02.D = m_arrayConfig(K_D)
                 ' These strings must match the options in main_handleSelect and the read mapping.

@@ -337,6 +337,9 @@ Namespace ModRTU
                     m_rxMutex.ReleaseMutex()
                 Catch ex As Exception
                 End Try
+                ' A mutex is not handed to a waiting thread in turn, so the reader yields here to let
+                ' a waiting Input take the lock before the next Read.
+                Thread.Sleep(1)
             Loop
         End Sub
 
@@ -483,6 +486,29 @@ Namespace ModRTU
         End Function
 
         ''' <summary>
+        ''' Checks a read reply: unit, function, byte count, that many bytes of register values
+        ''' (high byte first), then the checksum. Returns False while the frame is not yet whole or
+        ''' fails its checksum; else loads the values into m_Data and DataLength.
+        ''' </summary>
+        Private Function parseReadMultiple() As Boolean
+            Dim iFrame As Integer = 3 + m_rxBuffer(2)
+
+            ' abort if the frame is not yet whole
+            If m_rxLength < iFrame + 2 Then Return False
+
+            ' verify CRC16
+            Dim iCRC As Integer = calcCRC16(m_rxBuffer, iFrame)
+            If iCRC <> getWord(m_rxBuffer(iFrame), m_rxBuffer(iFrame + 1)) Then Return False
+
+            DataLength = m_rxBuffer(2) \ 2
+            For i As Integer = 0 To DataLength - 1
+                m_Data(i) = getWord(m_rxBuffer(3 + (2 * i)), m_rxBuffer(4 + (2 * i)))
+            Next i
+
+            Return True
+        End Function
+
+        ''' <summary>
         ''' Dispatches a received frame. Returns False while the frame is too short or fails its
         ''' checks, so Input leaves the bytes in place and can try again as more arrive.
         ''' </summary>
@@ -578,12 +604,14 @@ Namespace ModRTU
         End Function
 
         ''' <summary>
-        ''' Clearing m_bContinue before closing lets the reader leave its loop, because its blocked
-        ''' Read throws once the port closes.
+        ''' Clearing m_bContinue lets the reader leave its loop at its next check, within the port's
+        ''' ReadTimeout. It is waited for before the port closes, so it cannot read from a port that
+        ''' a following Connect opens.
         ''' </summary>
         Public Sub Close()
 
             m_bContinue = False
+            m_threadRead.Join()
 
             m_ComPort.Close()
             m_threadRead = Nothing
