@@ -6,7 +6,7 @@ Imports System.Reflection
 ''' </summary>
 Public Class FormsTests
 
-    Private Shared Function Config(ByVal frm As frmMain) As String()
+    Friend Shared Function Config(ByVal frm As frmMain) As String()
         Return GetType(frmMain).GetField("m_arrayConfig", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm)
     End Function
 

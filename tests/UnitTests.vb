@@ -18,10 +18,6 @@ Public Class UnitTests
         Return frm
     End Function
 
-    Private Shared Function Config(ByVal frm As frmMain) As String()
-        Return GetType(frmMain).GetField("m_arrayConfig", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm)
-    End Function
-
     <Fact>
     Public Sub ModbusReadGivesTheSetupAndSendStoresEveryField()
         Using unit As New StandInUnit("modbus")
@@ -58,6 +54,25 @@ Public Class UnitTests
     End Sub
 
     <Fact>
+    Public Sub ModbusReadReplyIsTakenOnlyWholeWithAGoodChecksum()
+        Dim rtu As New CModRTU
+        Dim rxBuffer() As Byte = GetType(CModRTU).GetField("m_rxBuffer", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+        Dim rxLength As FieldInfo = GetType(CModRTU).GetField("m_rxLength", BindingFlags.NonPublic Or BindingFlags.Static)
+        Dim parse As MethodInfo = GetType(CModRTU).GetMethod("parseReadMultiple", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim reply() As Byte = {1, 3, 4, 0, 2, &HFF, &HFE, &H9B, &H83}
+        reply.CopyTo(rxBuffer, 0)
+
+        rxLength.SetValue(Nothing, reply.Length - 1)
+        Assert.False(parse.Invoke(rtu, Nothing))
+        rxBuffer(7) = &H83
+        rxLength.SetValue(Nothing, reply.Length)
+        Assert.False(parse.Invoke(rtu, Nothing))
+        rxBuffer(7) = &H9B
+        Assert.True(parse.Invoke(rtu, Nothing))
+        Assert.Equal({2, 2, &HFFFE}, {rtu.DataLength, rtu(0), rtu(1)})
+    End Sub
+
+    <Fact>
     Public Sub LegacyReadGivesTheSetupAndSendStoresIt()
         Using unit As New StandInUnit("legacy")
             Dim vg As New CVGLegacy With {.PortName = unit.m_PortName}
@@ -82,7 +97,7 @@ Public Class UnitTests
         Using unit As New StandInUnit("modbus"), frm As frmMain = MainWindowOn(unit.m_PortName)
             frm.menuFile_Read.PerformClick()
             Assert.Equal("Current Type: VG02B", frm.StatusBarType.Text)
-            Assert.Equal({"3", "36", "Meters/Second", "11", "30.5", "7.25", "22.125", "45"}, Config(frm).Take(8))
+            Assert.Equal({"3", "36", "Meters/Second", "11", "30.5", "7.25", "22.125", "45"}, FormsTests.Config(frm).Take(8))
         End Using
     End Sub
 
@@ -91,14 +106,14 @@ Public Class UnitTests
         Using unit As New StandInUnit("legacy"), frm As frmMain = MainWindowOn(unit.m_PortName), sender As frmMain = MainWindowOn(unit.m_PortName)
             frm.menuFile_Read.PerformClick()
             Assert.Equal("Current Type: Legacy", frm.StatusBarType.Text)
-            Assert.Equal({"3", "6", "Time (milliseconds)", "11", "20.125", "5.25", "18.5", "60"}, Config(frm).Take(8))
+            Assert.Equal({"3", "6", "Time (milliseconds)", "11", "20.125", "5.25", "18.5", "60"}, FormsTests.Config(frm).Take(8))
 
             ' A new window sends its defaults, and a second read takes them back.
             sender.menuFile_Send.PerformClick()
             Assert.Equal("Current Type: Legacy", sender.StatusBarType.Text)
             Assert.Equal("Configuration sent successfully.", sender.StatusBarMsg.Text)
             frm.menuFile_Read.PerformClick()
-            Assert.Equal(Config(sender), Config(frm))
+            Assert.Equal(FormsTests.Config(sender), FormsTests.Config(frm))
         End Using
     End Sub
 
