@@ -247,18 +247,18 @@ Public Class CVGLegacy
         bDone = False
         Do Until (bDone = True)
             ' A reply counts as complete only when more than 16 bytes have arrived, the first is
-            ' &H3 and the last is CR. Otherwise the method returns False after 2500 ms.
+            ' &H3 and the last is CR. Otherwise the method returns False after Timeout ms.
             If m_rxLength > 16 Then
                 If m_rxBuffer(0) = &H3 And m_rxBuffer(m_rxLength - 1) = &HD Then
                     Return parseConfig()
                 Else
-                    If (Environment.TickCount - lastTick) > 2500 Then
+                    If (Environment.TickCount - lastTick) > m_TimeoutMS Then
                         bDone = True
                     End If
                     Threading.Thread.Sleep(10)
                 End If
             Else
-                If (Environment.TickCount - lastTick) > 2500 Then bDone = True
+                If (Environment.TickCount - lastTick) > m_TimeoutMS Then bDone = True
             End If
             Threading.Thread.Sleep(10)
         Loop
@@ -280,7 +280,7 @@ Public Class CVGLegacy
                     Return False
                 End If
             Else
-                If (Environment.TickCount - lastTick) > 2500 Then bDone = True
+                If (Environment.TickCount - lastTick) > m_TimeoutMS Then bDone = True
             End If
             Threading.Thread.Sleep(10)
         Loop
@@ -293,11 +293,11 @@ Public Class CVGLegacy
             m_ComPort = Nothing
         End If
         m_ComPort = New IO.Ports.SerialPort
-        m_ComPort.BaudRate = 9600
+        m_ComPort.BaudRate = m_ComBaud
         m_ComPort.PortName = m_PortName
-        m_ComPort.Parity = IO.Ports.Parity.None
-        m_ComPort.DataBits = 8
-        m_ComPort.StopBits = IO.Ports.StopBits.One
+        m_ComPort.Parity = m_ComParity
+        m_ComPort.DataBits = m_ComDataBits
+        m_ComPort.StopBits = m_ComStopBits
         m_ComPort.ReadTimeout = 1000
         m_ComPort.WriteTimeout = 1000
         ' An exception from Open is not caught here and reaches the caller.
@@ -308,6 +308,7 @@ Public Class CVGLegacy
             m_rxLength = 0
             m_rxMutex.WaitOne()
             m_threadRead = New Threading.Thread(AddressOf Read)
+            m_threadRead.IsBackground = True
             m_threadRead.Start()
             m_rxMutex.ReleaseMutex()
             ' Gives the reader thread time to start before the request goes out.
@@ -335,11 +336,11 @@ Public Class CVGLegacy
             m_ComPort = Nothing
         End If
         m_ComPort = New IO.Ports.SerialPort
-        m_ComPort.BaudRate = 9600
+        m_ComPort.BaudRate = m_ComBaud
         m_ComPort.PortName = m_PortName
-        m_ComPort.Parity = IO.Ports.Parity.None
-        m_ComPort.DataBits = 8
-        m_ComPort.StopBits = IO.Ports.StopBits.One
+        m_ComPort.Parity = m_ComParity
+        m_ComPort.DataBits = m_ComDataBits
+        m_ComPort.StopBits = m_ComStopBits
         m_ComPort.ReadTimeout = 1000
         m_ComPort.WriteTimeout = 1000
         m_ComPort.Open()
@@ -348,6 +349,7 @@ Public Class CVGLegacy
             m_rxLength = 0
             m_rxMutex.WaitOne()
             m_threadRead = New Threading.Thread(AddressOf Read)
+            m_threadRead.IsBackground = True
             m_threadRead.Start()
             m_rxMutex.ReleaseMutex()
             Threading.Thread.Sleep(50)

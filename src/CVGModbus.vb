@@ -76,6 +76,10 @@ Partial Public Class CVGModbus
         Dim bDone As Boolean
         m_Modbus = New CModRTU
         m_Modbus.PortName = m_PortName
+        m_Modbus.BaudRate = m_ComBaud
+        m_Modbus.StopBits = m_ComStopBits
+        m_Modbus.Parity = m_ComParity
+        m_Modbus.DataBits = m_ComDataBits
         ' Nothing is sent if the port cannot be connected.
         If (m_Modbus.Connect) = False Then Return False
         m_Modbus.File = ModFile.HoldingRegister
@@ -100,9 +104,9 @@ Partial Public Class CVGModbus
                     bOK = False
                 End If
             Else
-                ' Gives up 2500 ms after the request if no input arrives, and bOK keeps its
+                ' Gives up Timeout ms after the request if no input arrives, and bOK keeps its
                 ' default False.
-                If (Environment.TickCount - lastTick) > 2500 Then bDone = True
+                If (Environment.TickCount - lastTick) > m_TimeoutMS Then bDone = True
             End If
             Threading.Thread.Sleep(10)
         Loop
@@ -117,6 +121,10 @@ Partial Public Class CVGModbus
         Dim bOK As Boolean = False, bDone As Boolean
         m_Modbus = New CModRTU
         m_Modbus.PortName = m_PortName
+        m_Modbus.BaudRate = m_ComBaud
+        m_Modbus.StopBits = m_ComStopBits
+        m_Modbus.Parity = m_ComParity
+        m_Modbus.DataBits = m_ComDataBits
         If (m_Modbus.Connect) = False Then Return False
         m_Modbus.File = ModFile.HoldingRegister
         m_Modbus.Offset = 0
@@ -133,7 +141,7 @@ Partial Public Class CVGModbus
                 ' The result is parseConfig's, taken from the first input that arrives.
                 bOK = parseConfig()
             Else
-                If (Environment.TickCount - lastTick) > 2500 Then bDone = True
+                If (Environment.TickCount - lastTick) > m_TimeoutMS Then bDone = True
             End If
             Threading.Thread.Sleep(10)
         Loop

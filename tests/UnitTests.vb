@@ -21,8 +21,11 @@ Public Class UnitTests
     <Fact>
     Public Sub ModbusReadGivesTheSetupAndSendStoresEveryField()
         Using unit As New StandInUnit("modbus")
-            Dim vg As New CVGModbus With {.PortName = unit.m_PortName}
+            Dim vg As New CVGModbus With {.PortName = unit.m_PortName, .BaudRate = 19200}
             Assert.True(vg.ReadConfig())
+            ' The port was opened at the speed asked for.
+            Dim stty As Process = Process.Start(New ProcessStartInfo("stty", "-F " & unit.m_PortName & " speed") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Assert.Equal("19200", stty.StandardOutput.ReadLine())
             Assert.Equal({2, 1, 3}, {vg.FirmwareMajor, vg.FirmwareMinor, vg.NumInputs})
             Assert.Equal(CVGBase.VGUnits.MPS, vg.CalcUnits)
             Assert.Equal({36D, 11D, 30.5D, 7.25D, 22.125D, 45D}, {vg.D, vg.RD, vg.LIN, vg.hEntry, vg.hTotal, vg.Angle})
@@ -36,13 +39,26 @@ Public Class UnitTests
             Assert.Equal(CVGBase.VGUnits.TimeMS, vg.CalcUnits)
             Assert.Equal({12D, 11D, 24.166D, 6.712D, 20.785D, -12.5D}, {vg.D, vg.RD, vg.LIN, vg.hEntry, vg.hTotal, vg.Angle})
         End Using
+
+        ' A unit that does not answer is given up on after Timeout: about 2 s here with the reader's
+        ' 1 s reads, against 4 s for the default 2500 ms.
+        Using silent As New StandInUnit("legacy")
+            Dim vg As New CVGModbus With {.PortName = silent.m_PortName, .Timeout = 20}
+            Dim watch As Stopwatch = Stopwatch.StartNew()
+            Assert.False(vg.ReadConfig())
+            Assert.InRange(watch.ElapsedMilliseconds, 0, 3000)
+        End Using
     End Sub
 
     <Fact>
-    Public Sub ModbusExceptionReplyIsCompleteWithItsErrorCode()
+    Public Sub ModbusReconnectStopsTheOldReaderAndAnExceptionReplyIsComplete()
         Using unit As New StandInUnit("modbus")
             Dim rtu As New CModRTU With {.PortName = unit.m_PortName, .Offset = 15, .Length = 10, .FC = FunctionCode.ReadMultipleRegisters}
+            Dim reader As FieldInfo = GetType(CModRTU).GetField("m_threadRead", BindingFlags.NonPublic Or BindingFlags.Static)
             Assert.True(rtu.Connect())
+            Dim firstReader As Threading.Thread = reader.GetValue(Nothing)
+            Assert.True(rtu.Connect())
+            Assert.False(firstReader.IsAlive)
             rtu.Send()
             Dim lastTick As Long = Environment.TickCount
             Do Until rtu.Input() OrElse Environment.TickCount - lastTick > 2500
@@ -54,7 +70,7 @@ Public Class UnitTests
     End Sub
 
     <Fact>
-    Public Sub ModbusReadReplyIsTakenOnlyWholeWithAGoodChecksum()
+    Public Sub ModbusRepliesAreTakenOnlyWholeWithAGoodChecksum()
         Dim rtu As New CModRTU
         Dim rxBuffer() As Byte = GetType(CModRTU).GetField("m_rxBuffer", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
         Dim rxLength As FieldInfo = GetType(CModRTU).GetField("m_rxLength", BindingFlags.NonPublic Or BindingFlags.Static)
@@ -70,6 +86,15 @@ Public Class UnitTests
         rxBuffer(7) = &H9B
         Assert.True(parse.Invoke(rtu, Nothing))
         Assert.Equal({2, 2, &HFFFE}, {rtu.DataLength, rtu(0), rtu(1)})
+
+        ' A write reply echoes a start address that may have the top bit set.
+        Dim parseWrite As MethodInfo = GetType(CModRTU).GetMethod("parseWriteMultiple", BindingFlags.NonPublic Or BindingFlags.Instance)
+        rtu.Offset = &H8000
+        rtu.Length = 1
+        reply = {1, 16, &H80, 0, 0, 1, &H28, &H9}
+        reply.CopyTo(rxBuffer, 0)
+        rxLength.SetValue(Nothing, reply.Length)
+        Assert.True(parseWrite.Invoke(rtu, Nothing))
     End Sub
 
     <Fact>

@@ -472,8 +472,8 @@ Namespace ModRTU
             If iCRC <> getWord(m_rxBuffer(m_rxLength - 2), m_rxBuffer(m_rxLength - 1)) Then Return False
 
             ' ensure the offset and length match
-            Dim iOffset As Int16 = getWord(m_rxBuffer(2), m_rxBuffer(3))
-            Dim iLength As Int16 = getWord(m_rxBuffer(4), m_rxBuffer(5))
+            Dim iOffset As Int32 = getWord(m_rxBuffer(2), m_rxBuffer(3))
+            Dim iLength As Int32 = getWord(m_rxBuffer(4), m_rxBuffer(5))
 
             ' DataLength is cleared before the comparison, so it is 0 after any reply that passes
             ' the checksum, whether it matches or not.
@@ -555,7 +555,9 @@ Namespace ModRTU
         Public Function Connect() As Boolean
             ' have we already connected to the port?
             If Not m_ComPort Is Nothing Then
-                ' kill any previous connection
+                ' kill any previous connection, and its reader if Close has not stopped it
+                m_bContinue = False
+                If Not m_threadRead Is Nothing Then m_threadRead.Join()
                 m_ComPort.Close()
                 m_ComPort = Nothing
             End If
@@ -566,11 +568,11 @@ Namespace ModRTU
             m_ComPort = New SerialPort
 
             ' configure the port
-            m_ComPort.BaudRate = 9600
+            m_ComPort.BaudRate = m_ComBaud
             m_ComPort.PortName = Me.m_PortName
-            m_ComPort.Parity = Parity.None
-            m_ComPort.DataBits = 8
-            m_ComPort.StopBits = StopBits.One
+            m_ComPort.Parity = m_ComParity
+            m_ComPort.DataBits = m_ComDataBits
+            m_ComPort.StopBits = m_ComStopBits
             m_ComPort.ReadTimeout = 1000
             m_ComPort.WriteTimeout = 1000
 
@@ -592,6 +594,7 @@ Namespace ModRTU
                 ' until this thread releases it. The 50 ms sleep gives the thread time to begin.
                 m_rxMutex.WaitOne()
                 m_threadRead = New Thread(AddressOf Read)
+                m_threadRead.IsBackground = True
                 m_threadRead.Start()
                 m_rxMutex.ReleaseMutex()
 
