@@ -91,7 +91,6 @@ Partial Public Class CVGModbus
         m_Modbus.UnitID = 1
         compileConfig()
         m_Modbus.Send()
-        Dim dStart As Date = Now()
         Dim lastTick As Long = Environment.TickCount
         bDone = False
         Do Until (bDone = True)
@@ -132,7 +131,6 @@ Partial Public Class CVGModbus
         m_Modbus.FC = FunctionCode.ReadMultipleRegisters
         m_Modbus.UnitID = 1
         m_Modbus.Send()
-        Dim dStart As Date = Now()
         Dim lastTick As Long = Environment.TickCount
         bDone = False
         Do Until (bDone = True)

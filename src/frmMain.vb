@@ -230,8 +230,6 @@ Public Class frmMain
     Private Sub menuFile_Read_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuFile_Read.Click
         Dim mbus As CVGModbus
         Dim lv02 As CVGLegacy
-        Dim bUnitType As UnitType
-        Dim uUnit As CVGBase.VGUnits
 
         'first check to make sure our port name is okay
         If (m_PortName.Length = 0) Then
@@ -302,7 +300,6 @@ Public Class frmMain
     Private Sub menuFile_Send_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuFile_Send.Click
         Dim mbus As CVGModbus
         Dim lv02 As CVGLegacy
-        Dim bUnitType As UnitType
         Dim szUnit As String
 
         'first check to make sure the port name is okay
