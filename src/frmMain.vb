@@ -3,8 +3,7 @@ Imports System.IO.Ports
 Public Class frmMain
 
     ''' <summary>
-    ''' These indices address m_arrayConfig, and main_handleSelect sets m_iInputIndex to the same
-    ''' numbers. Keep the two in step when adding or reordering fields.
+    ''' These indices address m_arrayConfig, and main_handleSelect sets m_iInputIndex to them.
     ''' </summary>
     Private Const K_NUMINPUTS = 0
     Private Const K_D = 1
@@ -69,7 +68,7 @@ Public Class frmMain
             'configure GUI
             btnEdit.Enabled = True
             m_iInputType = 1
-            m_iInputIndex = 0
+            m_iInputIndex = K_NUMINPUTS
             ' An upper bound of 2 gives three slots, of which two are filled.
             ReDim Preserve m_arrayOptions(2)
             m_arrayOptions(0) = "2"
@@ -79,7 +78,7 @@ Public Class frmMain
             'configure GUI
             btnEdit.Enabled = True
             m_iInputType = 1
-            m_iInputIndex = 1
+            m_iInputIndex = K_D
             ReDim Preserve m_arrayOptions(3)
             m_arrayOptions(0) = "6"
             m_arrayOptions(1) = "12"
@@ -89,7 +88,7 @@ Public Class frmMain
             'configure GUI
             btnEdit.Enabled = True
             m_iInputType = 1
-            m_iInputIndex = 2
+            m_iInputIndex = K_CALCUNITS
             ReDim Preserve m_arrayOptions(3)
             m_arrayOptions(0) = "Feet/Second"
             m_arrayOptions(1) = "Meters/Second"
@@ -99,7 +98,7 @@ Public Class frmMain
             'configure GUI
             btnEdit.Enabled = True
             m_iInputType = 1
-            m_iInputIndex = 3
+            m_iInputIndex = K_RD
             ' Only one option is offered, so the pick list holds a single value.
             ReDim Preserve m_arrayOptions(1)
             m_arrayOptions(0) = "11"
@@ -108,25 +107,25 @@ Public Class frmMain
             'configure GUI
             btnEdit.Enabled = True
             m_iInputType = 0
-            m_iInputIndex = 4
+            m_iInputIndex = K_LIN
             m_iNumOptions = 0
         ElseIf (szPath.CompareTo("3-Input Configuration\h_entry") = 0) Then
             'configure GUI
             btnEdit.Enabled = True
             m_iInputType = 0
-            m_iInputIndex = 5
+            m_iInputIndex = K_HENTRY
             m_iNumOptions = 0
         ElseIf (szPath.CompareTo("3-Input Configuration\h_tot") = 0) Then
             'configure GUI
             btnEdit.Enabled = True
             m_iInputType = 0
-            m_iInputIndex = 6
+            m_iInputIndex = K_HTOT
             m_iNumOptions = 0
         ElseIf (szPath.CompareTo("3-Input Configuration\Angle") = 0) Then
             'configure GUI
             btnEdit.Enabled = True
             m_iInputType = 0
-            m_iInputIndex = 7
+            m_iInputIndex = K_ANGLE
             m_iNumOptions = 0
         Else
             btnEdit.Enabled = False

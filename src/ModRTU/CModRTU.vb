@@ -381,7 +381,7 @@ Namespace ModRTU
             m_txBuffer(0) = m_UnitID
 
             ' function code
-            m_txBuffer(1) = 3
+            m_txBuffer(1) = FunctionCode.ReadMultipleRegisters
 
             ' starting address
             m_txBuffer(2) = CByte((m_Offset And &HFF00) >> 8)
@@ -418,7 +418,7 @@ Namespace ModRTU
             Pos += 1
 
             ' function code
-            m_txBuffer(Pos) = 16
+            m_txBuffer(Pos) = FunctionCode.WriteMultipleRegisters
             Pos += 1
 
             ' starting address
