@@ -373,7 +373,7 @@ Namespace ModRTU
         ''' goes out as 01 02.
         ''' </summary>
         Private Sub ReadMultipleRegisters()
-            Dim Length As Integer
+            Dim crc As Integer
 
             ' unit id
             ReDim m_txBuffer(7)
@@ -393,11 +393,10 @@ Namespace ModRTU
 
 
             ' crc16
-            Length = calcCRC16(m_txBuffer, 6)
-            ' Length here holds the checksum, not a size. Its upper byte goes first, the same
-            ' order the parse functions read it in.
-            m_txBuffer(6) = CByte((Length And &HFF00) >> 8)
-            m_txBuffer(7) = CByte(Length And &HFF)
+            crc = calcCRC16(m_txBuffer, 6)
+            ' The checksum's upper byte goes first, the order the parse functions read it in.
+            m_txBuffer(6) = CByte((crc And &HFF00) >> 8)
+            m_txBuffer(7) = CByte(crc And &HFF)
 
         End Sub
 
