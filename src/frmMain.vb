@@ -189,10 +189,8 @@ Public Class frmMain
     Private Sub treeConfig_AfterSelect(ByVal sender As Object, _
        ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles treeConfig.AfterSelect
 
-        Dim extractNode As TreeNode
-        extractNode = e.Node
-        lblCurrentProperty.Text = extractNode.FullPath
-        m_szCurrentPath = extractNode.FullPath
+        lblCurrentProperty.Text = e.Node.FullPath
+        m_szCurrentPath = e.Node.FullPath
         main_handleSelect(m_szCurrentPath)
     End Sub
 
@@ -378,9 +376,7 @@ Public Class frmMain
     Private Sub menuPref_Comm_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuPref_Comm.Click
         Dim frm As New frmComm(m_PortName, m_UnitType)
         ' Settings change only on OK. Cancel keeps the previous port and type.
-        Dim bVal As Boolean = (frm.ShowDialog() = Windows.Forms.DialogResult.OK)
-
-        If (bVal) Then
+        If (frm.ShowDialog() = Windows.Forms.DialogResult.OK) Then
             m_PortName = frm.m_PortName
             If (frm.optVG02B.Checked = True) Then
                 m_UnitType = UnitType.Modbus
