@@ -138,18 +138,18 @@ Public Class frmMain
     ''' again.
     ''' </summary>
     Private Sub main_AutoDetect()
-        Dim l As New CVGLegacy
-        Dim mdbus As CVGModbus
+        Dim lv02 As New CVGLegacy
+        Dim mbus As CVGModbus
         Dim bSuccess As Boolean = False
 
-        l.PortName = m_PortName
-        l.BaudRate = 9600
-        l.DataBits = 8
-        l.StopBits = StopBits.One
-        l.Parity = Parity.None
+        lv02.PortName = m_PortName
+        lv02.BaudRate = 9600
+        lv02.DataBits = 8
+        lv02.StopBits = StopBits.One
+        lv02.Parity = Parity.None
         StatusBarMsg.Text = "Checking for Legacy VG02..."
         ' True means the unit answered to the legacy protocol.
-        bSuccess = l.ReadConfig()
+        bSuccess = lv02.ReadConfig()
         If (bSuccess) Then
             'found Legacy VG02
             StatusBarMsg.Text = "Legacy VG02 found."
@@ -160,14 +160,14 @@ Public Class frmMain
             System.Threading.Thread.Sleep(30)
             StatusBarMsg.Text = "Checking for VG02B..."
 
-            mdbus = New CVGModbus()
-            mdbus.PortName = m_PortName
-            mdbus.BaudRate = 9600
-            mdbus.DataBits = 8
-            mdbus.StopBits = StopBits.One
-            mdbus.Parity = Parity.None
+            mbus = New CVGModbus()
+            mbus.PortName = m_PortName
+            mbus.BaudRate = 9600
+            mbus.DataBits = 8
+            mbus.StopBits = StopBits.One
+            mbus.Parity = Parity.None
 
-            bSuccess = mdbus.ReadConfig()
+            bSuccess = mbus.ReadConfig()
             If (bSuccess) Then
                 'found VG02B
                 StatusBarMsg.Text = "VG02B found."
