@@ -174,8 +174,7 @@ Public Class CVGLegacy
         st = st & Str(LIN) & " "
         st = st & Str(Angle) & Chr(13)
 
-        Dim a As New System.Text.ASCIIEncoding
-        m_txBuffer = a.GetBytes(st)
+        m_txBuffer = System.Text.Encoding.ASCII.GetBytes(st)
         ' ASCII gives one byte per character, so the string length equals the byte count.
         m_txLength = st.Length
     End Function

@@ -18,7 +18,6 @@ Public Class frmComm
     Private Sub frmComm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Dim sName As String
-        Dim iIndex As Integer
         Dim sPorts() As String = System.IO.Ports.SerialPort.GetPortNames()
 
         cboPort.Items.Clear()
@@ -31,8 +30,7 @@ Public Class frmComm
         cboPort.Sorted = True
 
         ' Gives -1 when the saved port is not listed, which leaves nothing selected.
-        iIndex = cboPort.FindStringExact(Me.m_PortName)
-        cboPort.SelectedIndex = iIndex
+        cboPort.SelectedIndex = cboPort.FindStringExact(Me.m_PortName)
 
     End Sub
 
